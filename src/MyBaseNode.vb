@@ -50,7 +50,7 @@ Public Class MyBaseNode
 
         ' Otherwise the passed node goes under this node's parent and is then selected and
         ' expanded.
-        Me.ParentNode.AddChild(Me)
+        Me.ParentNode.AddChild(newNode)
         newNode.Insert(Me.ParentNode)
         Me.Snapin.ResultViewConsole.SelectScopeItem(newNode.HScopeItem)
         Me.Snapin.ConsoleNameSpace.Expand(Convert.ToUInt32(newNode.HScopeItem))

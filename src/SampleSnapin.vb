@@ -14,6 +14,8 @@ Imports Ironring.Management.MMC
     Public Sub New()
         ' The root node is created during construction.
         InitNodes()
+        InitScopeViewImages()
+        InitResultViewImages()
     End Sub
 
     Public Sub InitScopeViewImages()
