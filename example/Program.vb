@@ -1,6 +1,4 @@
 ' Does MMC's part: lists the snap-in with its About, loads it into the console stand-in, shows the tree.
-Imports Ironring.Management.MMC
-Imports MMCVBNET
 
 Module Program
     Sub Main()

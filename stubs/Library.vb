@@ -1,5 +1,4 @@
 ' Stand-in for the snap-in library Ironring.Management.MMC: only the members MMCVBNET uses.
-Imports System.Data
 
 Public Class SnapinBase
     Public Property RootNode As BaseNode

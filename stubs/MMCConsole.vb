@@ -1,6 +1,5 @@
 ' Stand-in for MMC's console, the host: it creates and loads a snap-in, keeps the scope tree, the result
 ' list of the node shown and the image lists, and passes on the user's rename, properties and delete.
-Imports System.Reflection
 
 Public Class MMCConsole
     Public Snapin As SnapinBase

@@ -1,8 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports Ironring.Management.MMC
-Imports MMCVBNET
-Imports Xunit
-
 <Guid("0F1E2D3C-4B5A-6978-8796-A5B4C3D2E1F0")> Public Class Letters
     Inherits MyReportNode
     Public Sub New(ByVal snapin As SnapinBase, ByVal parentNode As BaseNode)
