@@ -6,7 +6,7 @@ Imports Ironring.Management.MMC
 Public Class MyBaseNode
     Inherits BaseNode
     Protected lpProvider As IPropertySheetCallback
-    Protected hanlder As IntPtr
+    Protected handler As IntPtr
     Public Sub New(ByVal snapin As SnapinBase)
         MyBase.New(snapin)
     End Sub

@@ -8,7 +8,7 @@ Imports System.Runtime.InteropServices
 Public Class MyReportNode
     Inherits ReportNode
     Protected lpProvider As IPropertySheetCallback
-    Protected hanlder As IntPtr
+    Protected handler As IntPtr
     Protected _selectedRowID As Integer
     Public Property SelectedRowID() As Integer
         Get
