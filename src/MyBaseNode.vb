@@ -43,7 +43,7 @@ Public Class MyBaseNode
         Dim newNode As BaseNode = e.Val
 
         ' In edit mode only the passed node's DisplayName is used, as the new name.
-        If editMode Then
+        If EditMode Then
             OnRename(newNode.DisplayName)
             Return
         End If

@@ -60,7 +60,7 @@ Public Class MyReportNode
         Dim newDataRow As DataRow = e.Val
         Dim lParam As Integer
         Dim id As UInteger
-        If Me.editMode Then
+        If Me.EditMode Then
             ' The cookie sits in the low 16 bits and the row ID above them. For example, cookie 3
             ' and row 5 give 3 Or 327680 = 327683. A cookie of 65536 or more would overlap the row
             ' ID.
