@@ -53,7 +53,7 @@ Public Class MyBaseNode
         Me.ParentNode.AddChild(newNode)
         newNode.Insert(Me.ParentNode)
         Me.Snapin.ResultViewConsole.SelectScopeItem(newNode.HScopeItem)
-        Me.Snapin.ConsoleNameSpace.Expand(Convert.ToUInt32(newNode.HScopeItem))
+        Me.Snapin.ConsoleNameSpace.Expand(newNode.HScopeItem)
     End Sub
 
     Private Sub Node_OnDeleteEvent(ByVal sender As Object, ByVal args As NodeEventArgs) Handles MyBase.OnDeleteEvent

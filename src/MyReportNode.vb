@@ -109,8 +109,7 @@ Public Class MyReportNode
             If (aAttribs.Length = 0) Then
                 Throw New SnapinException("Failed ot find GuidAttribute on Node class")
             Else
-                Dim g As System.Guid = New System.Guid(CType(aAttribs(0), GuidAttribute).Value)
-                Return g
+                Return New System.Guid(CType(aAttribs(0), GuidAttribute).Value)
             End If
         End Get
         Set(ByVal Value As System.Guid)
